@@ -14,6 +14,11 @@ Public Class INIDatei
     ' Das Löschen von Sektionen oder des Inhalts von Sektionen
     Private Declare Function DeletePrivateProfileSection Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal Section As String, ByVal NoKey As Integer, ByVal NoSetting As Integer, ByVal FileName As String) As Integer
 
+    ' Deklaration der Windows-API-Funktion
+    ' WritePrivateProfileString
+    ' Das Löschen eines Schlüssels
+    Private Declare Function DeletePrivateProfileKey Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal Section As String, ByVal Key As String, ByVal NoSetting As Integer, ByVal FileName As String) As Integer
+
     Public Sub New(ByVal Pfad_der_ini As String)
         ' Übernahme des Pfads der INI-Datei als Wert der Klassenvariable
         Pfad = Pfad_der_ini
@@ -81,8 +86,7 @@ Public Class INIDatei
         ' Ausführen der Windows-API-Funktion
         ' und verpacken des Ergebnisses in die
         ' Rückgabe der Methode SchlüsselLöschen
-        Dim Wert As String = Nothing
-        SchlüsselLöschen = (WritePrivateProfileString(Sektion, Schlüssel, Wert, Pfad) <> 0)
+        SchlüsselLöschen = (DeletePrivateProfileKey(Sektion, Schlüssel, 0, Pfad) <> 0)
     End Function
 
     Public Function SektionLöschen(ByVal Sektion As String) As Boolean

@@ -85,9 +85,9 @@ Module Modul_Start
                         '-------------------------------------------------------------------------------------------------------------------------------------------
                         Dim startInfo As System.Diagnostics.ProcessStartInfo
                         startInfo = New System.Diagnostics.ProcessStartInfo
-                        ' The quotes keep a temp path with spaces as one file name. The argument
-                        ' is passed as one quoted string.
-                        startInfo.FileName = """" & PfadTmp & "\" & ProduktName & "\" & "Zertifikat.exe" & """"
+                        ' FileName is taken as one file name, spaces included, so it needs no
+                        ' quotes. The argument is passed as one quoted string.
+                        startInfo.FileName = PfadTmp & "\" & ProduktName & "\" & "Zertifikat.exe"
                         startInfo.Arguments = """" & "true" & "|" & "true" & """"
                         startInfo.WindowStyle = ProcessWindowStyle.Normal
                         Dim myVBProcess As System.Diagnostics.Process = System.Diagnostics.Process.Start(startInfo)

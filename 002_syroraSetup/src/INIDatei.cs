@@ -24,6 +24,13 @@ namespace syrora.Setup
         [DllImport("kernel32", SetLastError = true, EntryPoint = "WritePrivateProfileStringA")]
         private static extern int DeletePrivateProfileSection([MarshalAs(UnmanagedType.VBByRefStr)] ref string Section, int NoKey, int NoSetting, [MarshalAs(UnmanagedType.VBByRefStr)] ref string FileName);
 
+        /// <summary>
+        /// Same export as WritePrivateProfileStringA; passing 0 for the value makes the API
+        /// remove the key.
+        /// </summary>
+        [DllImport("kernel32", SetLastError = true, EntryPoint = "WritePrivateProfileStringA")]
+        private static extern int DeletePrivateProfileKey([MarshalAs(UnmanagedType.VBByRefStr)] ref string Section, [MarshalAs(UnmanagedType.VBByRefStr)] ref string Key, int NoSetting, [MarshalAs(UnmanagedType.VBByRefStr)] ref string FileName);
+
 
         public INIDatei(string Pfad_der_ini)
         {
@@ -89,9 +96,8 @@ namespace syrora.Setup
             {
                 return functionReturnValue;
             }
-            // A null value makes WritePrivateProfileString remove the key instead of writing it.
-            string Wert = null;
-            functionReturnValue = WritePrivateProfileString(ref Sektion, ref Schlüssel, ref Wert, ref Pfad) != 0;
+            // A value of 0 makes WritePrivateProfileString remove the key instead of writing it.
+            functionReturnValue = DeletePrivateProfileKey(ref Sektion, ref Schlüssel, 0, ref Pfad) != 0;
             return functionReturnValue;
         }
 

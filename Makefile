@@ -1,0 +1,15 @@
+# make test: builds both parts, the stand-ins in stubs/ and runs all tests.
+# make start: builds and starts syroraSetup.exe here.
+export MONO_IOMAP = all
+export LD_LIBRARY_PATH := $(CURDIR)/stubs:$(LD_LIBRARY_PATH)
+WINDOWS = $(CURDIR)/stubs/Windows
+
+test:
+	$(MAKE) -C stubs
+	stubs/desktop dotnet test syroraSetup.slnx
+
+start:
+	$(MAKE) -C stubs
+	dotnet build 001_syroraSetup/src
+	mkdir -p $(WINDOWS)/system32 $(WINDOWS)/SysWOW64
+	windir=$(WINDOWS) stubs/desktop mono 001_syroraSetup/src/bin/Debug/net48/syroraSetup.exe
