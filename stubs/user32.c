@@ -2,6 +2,8 @@
  * CustomMessageBoxAPI declares. Built as libuser32.so, which Mono loads for Lib "user32".
  * MessageBoxA calls the kept CBT hook before it shows anything, as Windows does, and shows the
  * box with xmessage (Debian's x11-utils) on the display. */
+#define _GNU_SOURCE
+#include <fcntl.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -83,10 +85,12 @@ int MessageBoxA(int hWnd, char *lpText, const char *lpCaption, int uType)
     c = latin1(lpCaption);
     argv[0] = "xmessage"; argv[1] = "-center"; argv[2] = "-print"; argv[3] = "-title"; argv[4] = c;
     argv[5] = "-buttons"; argv[6] = buttons; argv[7] = text; argv[8] = NULL;
-    if (pipe(fd) == 0 && (pid = fork()) >= 0) {
+    /* xmessage keeps no other file of the program open: a pipe of another child that it held
+     * would not end while the box is up. */
+    if (pipe2(fd, O_CLOEXEC) == 0 && (pid = fork()) >= 0) {
         if (pid == 0) {
             dup2(fd[1], 1);
-            close(fd[0]);
+            close_range(3, ~0U, 0);
             execvp(argv[0], argv);
             perror("xmessage");
             _exit(127);
