@@ -6,7 +6,7 @@ WINDOWS = $(CURDIR)/stubs/Windows
 
 test:
 	$(MAKE) -C stubs
-	stubs/desktop dotnet test syroraSetup.slnx
+	DISPLAY= stubs/desktop dotnet test syroraSetup.slnx
 
 start:
 	$(MAKE) -C stubs
