@@ -180,8 +180,8 @@ int GetPrivateProfileStringA(const char *section, const char *key, const char *d
     return chars;
 }
 
-/* Declared As Long and passed through CInt: a 64-bit value that fits an Int32. */
-long GetCurrentThreadId(void)
+/* A DWORD, declared As Integer. */
+unsigned int GetCurrentThreadId(void)
 {
     return syscall(SYS_gettid);
 }

@@ -7,6 +7,8 @@ Public Class CustomMessageBoxAPI
     Private m_Caption2 As String
     Private m_Caption3 As String
     Private m_hWnd As Long
+    ' Keeps the hook delegate alive while the box is shown, so that it is not collected.
+    Private Shared m_HookProc As CallBack
 
     Private Const MB_OK As Integer = &H0
     Private Const MB_YESNOCANCEL As Integer = &H3
@@ -18,7 +20,7 @@ Public Class CustomMessageBoxAPI
     Private Declare Function MessageBox Lib "user32" Alias "MessageBoxA" (ByVal hwnd As Integer, ByVal lpText As String, ByVal lpCaption As String, ByVal wType As Integer) As Integer
     Private Declare Function SetDlgItemText Lib "user32" Alias "SetDlgItemTextA" (ByVal hDlg As Integer, ByVal nIDDlgItem As Integer, ByVal lpString As String) As Integer
     Private Declare Function SetWindowsHookEx Lib "user32" Alias "SetWindowsHookExA" (ByVal idHook As Integer, ByVal lpfn As CallBack, ByVal hmod As Integer, ByVal dwThreadId As Integer) As Integer
-    Private Declare Function GetCurrentThreadId Lib "kernel32" () As Long
+    Private Declare Function GetCurrentThreadId Lib "kernel32" () As Integer
     Private Declare Function UnhookWindowsHookEx Lib "user32" (ByVal hHook As Integer) As Integer
 
     'IDs der Buttons einer MessageBox
@@ -61,7 +63,8 @@ Public Class CustomMessageBoxAPI
         m_Caption3 = nButton3
 
         'Einbinden eines Hooks an das Windows-System
-        hHook = SetWindowsHookEx(WH_CBT, AddressOf MsgBoxHookProc, 0, CInt(GetCurrentThreadId()))
+        m_HookProc = AddressOf MsgBoxHookProc
+        hHook = SetWindowsHookEx(WH_CBT, m_HookProc, 0, CInt(GetCurrentThreadId()))
 
         'Testen der angeforderten Buttonmenge
         If nButton2 = "" And nButton3 = "" Then

@@ -1,5 +1,7 @@
 Public Class Form1
     Private Sub Form1_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+        ' Switching windows raises Activated again while DoEvents runs below, so the steps run once.
+        RemoveHandler Me.Activated, AddressOf Form1_Activated
         Me.Visible = True
         ' Each of the eleven steps below adds one: two library checks, eight extracted files and
         ' the final step. Adding a step needs a higher Maximum, or setting Value past it throws.

@@ -18,9 +18,9 @@ Module Modul_Start
     Public MsgString As String = ""
     <STAThread()> _
     Public Sub main()
-        ' Any runtime error is skipped and the next statement runs. A failed write, copy or
-        ' process start therefore shows no message.
-        On Error Resume Next
+        ' A runtime error, such as a failed copy or process start, is shown with its description
+        ' below, and then the next statement runs.
+        On Error GoTo Fehler
         Dim Debug As Boolean = False
         Dim CmdString As String
         Dim REG As New INIRegistry
@@ -140,6 +140,10 @@ Module Modul_Start
                 End If
             End If
         End If
+        Exit Sub
+Fehler:
+        MsgBox(Err.Description, MsgBoxStyle.Critical, "Fehler")
+        Resume Next
     End Sub
     ''' <summary>
     ''' Maps the pressed button: Yes or OK-only to 1, No to 2, Cancel to 0. Any other id leaves

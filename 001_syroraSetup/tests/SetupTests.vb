@@ -43,6 +43,14 @@ Public Class SetupTests
         Assert.Equal(File.ReadAllText(Temp & "/ZertifikatManager/lg.xls"), File.ReadAllText(LG & "/lg.xls"))
         Assert.Equal(File.ReadAllText(Temp & "/ZertifikatManager/lg.xlsb"), File.ReadAllText(LG & "/lg.xlsb"))
 
+        ' ZM installieren, Zertifikat.exe fehlt: the failed start is shown, then the process
+        ' that did not start can't be waited for
+        File.Move(Temp & "/ZertifikatManager/Zertifikat.exe", Temp & "/Zertifikat.exe")
+        Drücken("Frage", 0)
+        Assert.Equal("Cannot find the specified file", Meldung("Fehler"))
+        Assert.Equal("Object reference not set to an instance of an object", Meldung("Fehler"))
+        File.Move(Temp & "/Zertifikat.exe", Temp & "/ZertifikatManager/Zertifikat.exe")
+
         ' ZM installieren, dann Ende
         Drücken("Frage", 0)
         Drücken("Frage", 2)
