@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Threading
 Imports Xunit
 
 Public Class Form1Tests
@@ -33,7 +32,7 @@ Public Class Form1Tests
                                                         If Schritte.Count = 3 Then
                                                             Andere.Show()
                                                             Application.DoEvents()
-                                                            Thread.Sleep(500)
+                                                            Threading.Thread.Sleep(500)
                                                             Application.DoEvents()
                                                             Formular.Activate()
                                                         End If
