@@ -10,6 +10,6 @@ test:
 
 start:
 	$(MAKE) -C stubs
-	dotnet build 001_syroraSetup/src
+	dotnet build syroraSetup/src
 	mkdir -p $(WINDOWS)/system32 $(WINDOWS)/SysWOW64
-	windir=$(WINDOWS) stubs/desktop mono 001_syroraSetup/src/bin/Debug/net48/syroraSetup.exe
+	windir=$(WINDOWS) stubs/desktop mono syroraSetup/src/bin/Debug/net48/syroraSetup.exe
