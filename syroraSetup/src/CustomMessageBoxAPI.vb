@@ -64,7 +64,7 @@ Public Class CustomMessageBoxAPI
 
         'Einbinden eines Hooks an das Windows-System
         m_HookProc = AddressOf MsgBoxHookProc
-        hHook = SetWindowsHookEx(WH_CBT, m_HookProc, 0, CInt(GetCurrentThreadId()))
+        hHook = SetWindowsHookEx(WH_CBT, m_HookProc, 0, GetCurrentThreadId())
 
         'Testen der angeforderten Buttonmenge
         If nButton2 = "" And nButton3 = "" Then
