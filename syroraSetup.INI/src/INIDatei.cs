@@ -73,15 +73,13 @@ namespace syrora.Setup
         /// <param name="Wert">Der Wert</param>
         public bool WertSchreiben(string Sektion, string Schlüssel, string Wert)
         {
-            bool functionReturnValue = false;
             if (string.IsNullOrEmpty(Pfad))
             {
-                return functionReturnValue;
+                return false;
             }
             // A nonzero return means success; only an empty or null path is rejected here, and the
             // API may create the file if it is absent.
-            functionReturnValue = WritePrivateProfileString(ref Sektion, ref Schlüssel, ref Wert, ref Pfad) != 0;
-            return functionReturnValue;
+            return WritePrivateProfileString(ref Sektion, ref Schlüssel, ref Wert, ref Pfad) != 0;
         }
 
         /// <summary>
@@ -91,14 +89,12 @@ namespace syrora.Setup
         /// <param name="Schlüssel">Der zu löschende Schlüssel</param>
         public bool SchlüsselLöschen(string Sektion, string Schlüssel)
         {
-            bool functionReturnValue = false;
             if (string.IsNullOrEmpty(Pfad))
             {
-                return functionReturnValue;
+                return false;
             }
             // A value of 0 makes WritePrivateProfileString remove the key instead of writing it.
-            functionReturnValue = DeletePrivateProfileKey(ref Sektion, ref Schlüssel, 0, ref Pfad) != 0;
-            return functionReturnValue;
+            return DeletePrivateProfileKey(ref Sektion, ref Schlüssel, 0, ref Pfad) != 0;
         }
 
         /// <summary>
@@ -107,13 +103,11 @@ namespace syrora.Setup
         /// <param name="Sektion">Der Name der Sektion</param>
         public bool SektionLöschen(string Sektion)
         {
-            bool functionReturnValue = false;
             if (string.IsNullOrEmpty(Pfad))
             {
-                return functionReturnValue;
+                return false;
             }
-            functionReturnValue = DeletePrivateProfileSection(ref Sektion, 0, 0, ref Pfad) != 0;
-            return functionReturnValue;
+            return DeletePrivateProfileSection(ref Sektion, 0, 0, ref Pfad) != 0;
         }
 
 
