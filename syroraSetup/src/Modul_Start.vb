@@ -22,7 +22,7 @@ Module Modul_Start
         ' below, and then the next statement runs.
         On Error GoTo Fehler
         Dim Debug As Boolean = False
-        Dim CmdString As String
+        Dim AdminRechte As String
         Dim REG As New INIRegistry
         '-------------------------------------------------------------------------------------------------------------------------------------------
         'Debuggen starten?
@@ -30,14 +30,14 @@ Module Modul_Start
         Dim objIdentity As WindowsIdentity = WindowsIdentity.GetCurrent()
         Dim objPrincipal As New WindowsPrincipal(objIdentity)
         ' Feststellen, ob der Benutzer ein Administrator ist
-        CmdString = objPrincipal.IsInRole(WindowsBuiltInRole.Administrator).ToString
-        CmdString = LCase(CmdString)
+        AdminRechte = objPrincipal.IsInRole(WindowsBuiltInRole.Administrator).ToString
+        AdminRechte = LCase(AdminRechte)
         '-------------------------------------------------------------------------------------------------------------------------------------------
         If Debug = True Then
-            MsgBox("Admin-Rechte: '" & CmdString & "'")
+            MsgBox("Admin-Rechte: '" & AdminRechte & "'")
         End If
         ' IsInRole returns a Boolean, and its text "True" or "False" is compared in lower case.
-        If CmdString = LCase("False") Then
+        If AdminRechte = LCase("False") Then
             MsgBox("Benutzerrechte nicht ausreichend!" & vbCr & "Bitte als Administrator ausführen!", MsgBoxStyle.Information, "Information")
         Else
             Dim INI As New INIDatei("")
